@@ -1280,4 +1280,17 @@ Module basNetKyoutu7
         Return objParent.Controls(strName)
     End Function
 
+    ''' <summary>
+    ''' Cuts a fixed-layout field by bytes: the text as Shift_JIS (code page 932), intWLength bytes
+    ''' from the 1-based intWStart, decoded again. A range past the end stops at the end.
+    ''' </summary>
+    Public Function GARROLIO_MidB(ByVal strWData As String, ByVal intWStart As Integer, ByVal intWLength As Integer) As String
+        Dim sjisEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
+        Dim bytWData As Byte() = sjisEnc.GetBytes(strWData)
+
+        If intWStart > bytWData.Length Then Return ""
+        Return sjisEnc.GetString(bytWData, intWStart - 1, Math.Min(intWLength, bytWData.Length - intWStart + 1))
+
+    End Function
+
 End Module
