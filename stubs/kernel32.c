@@ -69,29 +69,28 @@ unsigned int GetPrivateProfileStringA(const char *app, const char *key, const ch
                                       char *buf, unsigned int size, const char *file)
 {
     char *lines[MAX_LINES], *path = unix_path(file), *found = NULL, *val, *sec;
-    char defbuf[4096];
+    char work[4096], defbuf[4096];
     int n = read_lines(path, lines), in = 0, i;
     size_t len;
 
     for (i = 0; i < n && !found; i++) {
-        char work[4096];
         strcpy(work, lines[i]);
         if ((sec = section_of(work)) != NULL)
             in = strcasecmp(sec, app) == 0;
-        else if (in && (val = value_of(strcpy(work, lines[i]), key)) != NULL)
-            found = val;
-        if (found) {
-            len = strlen(found);
-            if (len >= 2 && (found[0] == '"' || found[0] == '\'') && found[len - 1] == found[0]) {
-                found[len - 1] = '\0';
-                found++;
-            }
-            snprintf(defbuf, sizeof defbuf, "%s", found);
-        }
+        else if (in)
+            found = value_of(strcpy(work, lines[i]), key);
     }
-    if (!found)
+    if (found) {
+        len = strlen(found);
+        if (len >= 2 && (found[0] == '"' || found[0] == '\'') && found[len - 1] == found[0]) {
+            found[len - 1] = '\0';
+            found++;
+        }
+        val = found;
+    } else {
         snprintf(defbuf, sizeof defbuf, "%s", def ? def : "");
-    val = found ? defbuf : trim(defbuf);
+        val = trim(defbuf);
+    }
 
     for (i = 0; i < n; i++) free(lines[i]);
     free(path);
