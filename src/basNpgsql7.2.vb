@@ -112,8 +112,8 @@ Partial Module basNpgsql7
     End Function
 
     ''' <summary>
-    ''' Returns "OK-" or "NG-" followed by kakuninymd when it is present. It returns "" when no row
-    ''' is found or the row has no tekedymd. Only the first row returned is examined.
+    ''' Returns "OK-" or "NG-" followed by kakuninymd when it is present, for the patient's insurance
+    ''' strWHokenid. It returns "" when no row is found or the row has no tekedymd.
     ''' </summary>
     Public Function ORCA_Cheack_Hoken(ByVal strwPTCode As String, ByVal strWHokenid As String, ByVal strWKohiid As String, ByVal strWDay As String, ByVal intWNisu As Integer) As String
         Dim strTekey As String
@@ -122,9 +122,11 @@ Partial Module basNpgsql7
 
         Dim strKanjyaCode As String
         strKanjyaCode = Create_OrcaKanjyaCode(strwPTCode)
-        Dim strSql As String = "SELECT tbl_pthkninf.* from tbl_pthkninf INNER JOIN tbl_ptnum on tbl_pthkninf.ptid=tbl_ptnum.ptid WHERE tbl_ptnum.ptnum='" & QuoteSqlValue(strKanjyaCode) & "'"
+        Dim strSql As String = "SELECT tbl_pthkninf.* from tbl_pthkninf INNER JOIN tbl_ptnum on tbl_pthkninf.ptid=tbl_ptnum.ptid WHERE tbl_ptnum.ptnum='" & QuoteSqlValue(strKanjyaCode) & "' AND tbl_pthkninf.hknid=@hknid"
         Dim intRecCount As Integer
+        NpgsqlCmd.Parameters.Add(New NpgsqlParameter("hknid", NpgsqlTypes.NpgsqlDbType.Unknown) With {.Value = strWHokenid})
         intRecCount = Execute_QueryNpgSQL(strSql, 1)
+        NpgsqlCmd.Parameters.Clear()
         If (NpgsqlDataRdr IsNot Nothing) Then
             If NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read() = True
@@ -306,8 +308,8 @@ Partial Module basNpgsql7
     End Function
 
     ''' <summary>
-    ''' Returns "OK" when the patient number exists and "NG" when it does not. If
-    ''' Create_OrcaKanjyaCode throws, the result stays "".
+    ''' Returns "OK" when the patient number exists and "NG" when it does not. If the query fails
+    ''' or Create_OrcaKanjyaCode throws, the result is "".
     ''' </summary>
     Public Function ORCA_Check_Patient(ByVal strWPTCode As String) As String
         Dim rtn As String = ""
@@ -315,9 +317,9 @@ Partial Module basNpgsql7
             Dim strKanjyaCode As String
             strKanjyaCode = Create_OrcaKanjyaCode(strWPTCode)
             Dim strSql As String = "SELECT tbl_ptinf.* from tbl_ptinf INNER JOIN tbl_ptnum on tbl_ptinf.ptid=tbl_ptnum.ptid WHERE tbl_ptnum.ptnum='" & QuoteSqlValue(strKanjyaCode) & "'"
-            rtn = "NG"
             Dim intRecCount As Integer
             intRecCount = Execute_QueryNpgSQL(strSql, 1)
+            If intRecCount = 0 Then rtn = "NG"
             If (NpgsqlDataRdr IsNot Nothing) Then
                 If NpgsqlDataRdr.HasRows Then
                     Do While NpgsqlDataRdr.Read() = True
@@ -328,7 +330,7 @@ Partial Module basNpgsql7
                 End If
             End If
         Catch ex As Exception
-
+            rtn = ""
         End Try
         Return rtn
     End Function
@@ -383,7 +385,7 @@ Partial Module basNpgsql7
 
         Try
             ' LastDay is computed but not read here; rtn takes lastymd as stored.
-            Dim strSql As String = "SELECT tbl_srykarrk.*,to_date(lastymd,'YYYY/MM/DD') as LastDay FROM tbl_srykarrk"
+            Dim strSql As String = "SELECT tbl_srykarrk.*,to_date(lastymd,'yyyyMMdd') as LastDay FROM tbl_srykarrk"
 
             Dim strSql2 As String = " WHERE ptid='" & QuoteSqlValue(strwPTID) & "'"
             If strWKa.Length > 0 Then
@@ -418,7 +420,7 @@ Partial Module basNpgsql7
         rtn = ""
 
         Try
-            Dim strSql As String = "SELECT tbl_srykarrk.*,to_date(lastymd,'YYYY/MM/DD') as LastDay FROM tbl_srykarrk INNER JOIN tbl_ptnum ON tbl_srykarrk.ptid=tbl_ptnum.ptid"
+            Dim strSql As String = "SELECT tbl_srykarrk.*,to_date(lastymd,'yyyyMMdd') as LastDay FROM tbl_srykarrk INNER JOIN tbl_ptnum ON tbl_srykarrk.ptid=tbl_ptnum.ptid"
 
             Dim strSql2 As String = " WHERE ptnum='" & QuoteSqlValue(strwPTNum) & "'"
             If strWKa.Length > 0 Then
@@ -492,7 +494,7 @@ Partial Module basNpgsql7
         rtn = ""
 
         Try
-            Dim strSql As String = "SELECT tbl_srykarrk.*,to_date(lastymd,'YYYY/MM/DD') as LastDay FROM tbl_srykarrk"
+            Dim strSql As String = "SELECT tbl_srykarrk.*,to_date(lastymd,'yyyyMMdd') as LastDay FROM tbl_srykarrk"
 
             Dim strSql2 As String = " WHERE ptid='" & QuoteSqlValue(strwPTID) & "'"
 

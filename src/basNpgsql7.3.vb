@@ -239,11 +239,10 @@ Partial Module basNpgsql7
                 strWYoyakuKubun(i) = ""
             Next
 
-            ' The INNER JOIN drops reservations that have no matching tbl_yykcom row.
-            ' ORCA_GetYoyaku_Ka uses a LEFT JOIN instead, so the two can return different counts
-            ' for the same patient and day.
+            ' The LEFT JOIN keeps reservations without a tbl_yykcom row, as ORCA_GetYoyaku_Ka does;
+            ' their memo stays "".
             strInputSQL = "select  tbl_yyk.*,tbl_yykcom.comment " & _
-                          "from tbl_yyk INNER JOIN tbl_yykcom ON tbl_yyk.yykymd=tbl_yykcom.yykymd AND tbl_yyk.yykid=tbl_yykcom.yykid " & _
+                          "from tbl_yyk LEFT JOIN tbl_yykcom ON tbl_yyk.yykymd=tbl_yykcom.yykymd AND tbl_yyk.yykid=tbl_yykcom.yykid " & _
                           "Where ptid=" & SqlQuote(strwPTid) & " AND tbl_yyk.yykid<>0"
             If strWYDay.Length <> 0 Then
                 ' The day is converted to yyyyMMdd before use. An empty day drops the filter and

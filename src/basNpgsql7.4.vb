@@ -32,8 +32,10 @@ Partial Module basNpgsql7
             strSQL = "SELECT tbl_ptnum.ptnum, tbl_ptinf.* "
             strSQL = strSQL & "FROM tbl_ptinf "
             strSQL = strSQL & "INNER JOIN tbl_ptnum ON tbl_ptinf.ptid = tbl_ptnum.ptid "
-            strSQL = strSQL & "WHERE tbl_ptnum.ptnum='" & strWPTCode & "'"
+            strSQL = strSQL & "WHERE tbl_ptnum.ptnum=@ptnum"
+            NpgsqlCmd.Parameters.AddWithValue("ptnum", strWPTCode)
             IntRtn = Execute_QueryNpgSQL(strSQL, 1)
+            NpgsqlCmd.Parameters.Clear()
             If Not NpgsqlDataRdr Is Nothing Then
                 If NpgsqlDataRdr.HasRows Then
                     Do While NpgsqlDataRdr.Read = True

@@ -130,8 +130,8 @@ Partial Module basNpgsql7
 
 
     ''' <summary>
-    ''' This works like ORCA_Get_HokenFromHknnum, but the highest hkncombinum is used. The second
-    ''' condition compares tbl_ptnum.ptnum with strWPTNum, and strHokenKohi and strKohi1kubun are
+    ''' This works like ORCA_Get_HokenFromHknnum, but the highest hkncombinum is used. Both
+    ''' conditions compare tbl_ptnum.ptnum with strWPTNum, and strHokenKohi and strKohi1kubun are
     ''' not touched.
     ''' </summary>
     Public Function ORCA_Get_HokenFromHknnum2(ByVal strWPTNum As String, strWHokensyu As String, strWDay As String) As Integer
@@ -187,7 +187,7 @@ Partial Module basNpgsql7
                       "On (tbl_hkncombi.hospnum = tbl_pthkninf.hospnum) And (tbl_hkncombi.hknid = tbl_pthkninf.hknid) And (tbl_hkncombi.ptid = tbl_pthkninf.ptid)) LEFT JOIN tbl_ptkohinf " & _
                       "On (tbl_hkncombi.hospnum = tbl_ptkohinf.hospnum) And (tbl_hkncombi.koh1id = tbl_ptkohinf.kohid) And (tbl_hkncombi.ptid = tbl_ptkohinf.ptid)"
 
-            strSql3 = " where (tbl_hkncombi.ptid='" & Replace(strWPTNum, "'", "''") & "' AND tbl_hkncombi.hknnum='" & Replace(strWHokensyu, "'", "''") & "' AND (tbl_hkncombi.tekstymd<='" & Replace(strWDay, "'", "''") & "' AND tbl_hkncombi.tekedymd>='" & Replace(strWDay, "'", "''") & "')) or (tbl_ptnum.ptnum='" & Replace(strWPTNum, "'", "''") & "' AND tbl_hkncombi.koh1hknnum='" & Replace(strWHokensyu, "'", "''") & "' AND (tbl_hkncombi.tekstymd<='" & Replace(strWDay, "'", "''") & "' AND tbl_hkncombi.tekedymd>='" & Replace(strWDay, "'", "''") & "')) ORDER BY hkncombinum DESC"
+            strSql3 = " where (tbl_ptnum.ptnum='" & Replace(strWPTNum, "'", "''") & "' AND tbl_hkncombi.hknnum='" & Replace(strWHokensyu, "'", "''") & "' AND (tbl_hkncombi.tekstymd<='" & Replace(strWDay, "'", "''") & "' AND tbl_hkncombi.tekedymd>='" & Replace(strWDay, "'", "''") & "')) or (tbl_ptnum.ptnum='" & Replace(strWPTNum, "'", "''") & "' AND tbl_hkncombi.koh1hknnum='" & Replace(strWHokensyu, "'", "''") & "' AND (tbl_hkncombi.tekstymd<='" & Replace(strWDay, "'", "''") & "' AND tbl_hkncombi.tekedymd>='" & Replace(strWDay, "'", "''") & "')) ORDER BY hkncombinum DESC"
 
             intRtn = Log_Write("ORCA_Get_HokenFromHknnu2：", "SQL=" & strSql1 & strSql2 & strSql3)
             intRtn = Execute_QueryNpgSQL(strSql1 & strSql2 & strSql3, 1)
@@ -378,11 +378,12 @@ Partial Module basNpgsql7
             If NpgsqlDataRdr.HasRows Then
                 Do While NpgsqlDataRdr.Read = True
                     ' The columns hkncombi1..hkncombi20 pair with uid1..uid20 by suffix, and the
-                    ' first slot equal to intWCombi wins. An empty or non-numeric hkncombiN makes
-                    ' Convert.ToInt32 throw, and this function has no Try.
+                    ' first slot equal to intWCombi wins. An empty or non-numeric hkncombiN is
+                    ' skipped.
                     For i As Integer = 1 To 20
                         Dim strKey As String = "hkncombi" & i.ToString
-                        If Convert.ToInt32(NpgsqlDataRdr(strKey).ToString.Trim) = intWCombi Then
+                        Dim intSlot As Integer
+                        If Integer.TryParse(NpgsqlDataRdr(strKey).ToString.Trim, intSlot) AndAlso intSlot = intWCombi Then
                             Dim strKey1 As String = "uid" & i.ToString
                             strWRtn = NpgsqlDataRdr(strKey1).ToString.Trim
                             Exit For
@@ -427,12 +428,13 @@ Partial Module basNpgsql7
                 If NpgsqlDataRdr.HasRows Then
                     Do While NpgsqlDataRdr.Read = True
                         If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then
-                            strWdata = NpgsqlDataRdr("kanritbl").ToString.Trim
-                            If strWdata.Length > 0 Then
+                            strWdata = NpgsqlDataRdr("kanritbl").ToString
+                            If strWdata.Trim.Length > 0 Then
                                 ' These are fixed-width fields: 2, 1, 7, 1, 24 and 60 characters
-                                ' at offsets 0, 2, 3, 10, 11 and 35. The text needs at least 95
-                                ' characters after Trim. Shorter text throws, the function returns
-                                ' 1, and fields assigned before the failure keep their values.
+                                ' at offsets 0, 2, 3, 10, 11 and 35, read from the text with its
+                                ' padding kept. The text needs at least 95 characters. Shorter text
+                                ' throws, the function returns 1, and fields assigned before the
+                                ' failure keep their values.
                                 strORCAHospitalKenCode = strWdata.Substring(0, 2)
                                 strORCAHospitalTensu = strWdata.Substring(2, 1)
                                 strORCAHospitalCode = strWdata.Substring(3, 7)
@@ -479,20 +481,20 @@ Partial Module basNpgsql7
                 If NpgsqlDataRdr.HasRows Then
                     Do While NpgsqlDataRdr.Read = True
                         If Not IsDBNull(NpgsqlDataRdr("kanritbl")) Then
-                            strWdata = NpgsqlDataRdr("kanritbl").ToString.Trim
-                            If strWdata.Length > 0 Then
+                            strWdata = NpgsqlDataRdr("kanritbl").ToString
+                            If strWdata.Trim.Length > 0 Then
                                 ' The zip is the first 7 characters and the address is the next
                                 ' 100, left untrimmed, so the text needs at least 107 characters.
                                 strORCAHospitalZip = strWdata.Substring(0, 7)
                                 strORCAHospitalAddress = strWdata.Substring(7, 100)
                                 intLen = strWdata.Length
-                                ' Phone and fax come from the last 30 characters. With intLen =
-                                ' 30, Substring(15, 15) takes the last 15 as fax, and removing
-                                ' that text leaves the phone.
+                                ' Phone and fax come from the last 30 characters of the padded
+                                ' text. With intLen = 30, Substring(15, 15) takes the last 15 as
+                                ' fax, and the first 15 are the phone.
                                 strWTelFax = strWdata.Substring(intLen - 30, 30)
                                 intLen = strWTelFax.Length
                                 strORCAHospitalFax = strWTelFax.Substring(intLen - 15, intLen - 15).Trim
-                                strORCAHospitalTel = strWTelFax.Replace(strORCAHospitalFax, "").Trim
+                                strORCAHospitalTel = strWTelFax.Substring(0, intLen - 15).Trim
                             End If
                         End If
                         Exit Do

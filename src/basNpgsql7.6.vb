@@ -32,6 +32,8 @@ Partial Module basNpgsql7
         strPatientHokenHonka = ""
         strPatientHokenStart = ""
         strPatientHokenEnd = ""
+        strPatientHokenCode = ""
+        strPatientHokenName = ""
         intPatientKohiCount = 0
         ' Index 0 is never filled by this function; slots 1 and 2 hold the two public subsidies.
         ' The five arrays must already be sized to at least 6 elements before this call.
@@ -134,6 +136,9 @@ Partial Module basNpgsql7
                         ' The second subsidy goes into the slot after the first. That is slot 2
                         ' when koh1 was present, but slot 1 when the combination has only koh2.
                         intPatientKohiCount = intPatientKohiCount + 1
+                        If NpgsqlDataRdr("koh2_tanseidoname").ToString.Trim.Length > 0 Then
+                            strPatientKohiName(intPatientKohiCount) = NpgsqlDataRdr("koh2_tanseidoname").ToString.Trim
+                        End If
                         If NpgsqlDataRdr("ftnjanum2").ToString.Trim.Length > 0 Then
                             strPatientKohiNumberF(intPatientKohiCount) = NpgsqlDataRdr("ftnjanum2").ToString.Trim
                         End If

@@ -496,8 +496,9 @@ Partial Module basNpgsql7
                     End If
 
                     If Not IsDBNull(NpgsqlDataRdr.Item("kanritbl")) Then
-                        ' The name is the first 20 characters of kanritbl, trimmed.
-                        strORCAYoyakuDetailName(ORCA_Get_Yoyaku_Detail) = NpgsqlDataRdr.Item("kanritbl").ToString.Substring(0, 20).Trim
+                        ' The name is the first 20 characters of kanritbl, trimmed; shorter text is
+                        ' padded first.
+                        strORCAYoyakuDetailName(ORCA_Get_Yoyaku_Detail) = NpgsqlDataRdr.Item("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                     End If
 
                 Loop
@@ -567,7 +568,7 @@ Partial Module basNpgsql7
                     End If
 
                     If Not IsDBNull(NpgsqlDataRdr.Item("kanritbl")) Then
-                        strORCAYoyakuNaiyo(ORCA_Get_Yoyaku_Naiyo) = NpgsqlDataRdr.Item("kanritbl").ToString.Substring(0, 20).Trim
+                        strORCAYoyakuNaiyo(ORCA_Get_Yoyaku_Naiyo) = NpgsqlDataRdr.Item("kanritbl").ToString.PadRight(20).Substring(0, 20).Trim
                     End If
 
                 Loop

@@ -36,7 +36,7 @@ Partial Module basNpgsql7
             Dim strSQL, strSQL1 As String
 
 
-            strSQL = "SELECT tbl_jyurrk.*,to_date(sryymd,'YYYY/MM/DD') as SyohoDay FROM tbl_jyurrk"
+            strSQL = "SELECT tbl_jyurrk.*,to_date(sryymd,'yyyyMMdd') as SyohoDay FROM tbl_jyurrk"
             ' Strictly earlier than strWDay, so a visit on that same day is not returned; strWDay
             ' is compared as given and must use the same format as sryymd.
             strSQL1 = " WHERE ptid='" & EscapeSqlValue(strWPTID) & "' AND nyugaikbn='2' AND sryymd<'" & EscapeSqlValue(strWDay) & "'"
@@ -267,10 +267,10 @@ Partial Module basNpgsql7
                 intRet = Execute_QueryNpgSQL(strSQL, 0)
             End If
         Catch ex As Exception
-            '処理なし
+            Return -1
         End Try
-        ' Always returns 0, whether the insert or update succeeded or an exception was swallowed.
-        Return 0
+        ' Returns 0 when the insert and the header update succeeded, and -1 when either failed.
+        Return If(intRet = -1, -1, 0)
     End Function
 
     ''' <summary>

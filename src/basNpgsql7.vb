@@ -337,9 +337,9 @@ Partial Module basNpgsql7
         Dim rtn As Integer = 0
 
         Try
-            ' This uses the same blnOpenORCADB flag as Open_ORCA_DB while opening NpgsqlConn2. If
-            ' either one has succeeded, the other does nothing and returns 0.
-            If blnOpenORCADB = False Then
+            ' NpgsqlConn2 is slot 2, so this uses the blnOpenORCADB2 flag that Open_ORCA_DB2 and
+            ' Close_ORCA_DB2 use for it.
+            If blnOpenORCADB2 = False Then
                 basORCA7.strConnectionORCA = Create_Connection_Npgsql2()
                 'PGコネクション生成
                 NpgsqlConn2 = New NpgsqlConnection(basORCA7.strConnectionORCA)
@@ -350,11 +350,11 @@ Partial Module basNpgsql7
 
                 'トランザクションスタート
                 NpgsqlTran = NpgsqlConn2.BeginTransaction()
-                blnOpenORCADB = True
+                blnOpenORCADB2 = True
             End If
         Catch ex As Exception
             rtn = -1
-            blnOpenORCADB = False
+            blnOpenORCADB2 = False
         End Try
 
 
@@ -420,11 +420,11 @@ Partial Module basNpgsql7
         Dim wintcnt As Integer = 0
 
         Try
-            If blnOpenORCADB = True Then
-                ' This closes NpgsqlConn2 under the blnOpenORCADB flag, matching
+            If blnOpenORCADB2 = True Then
+                ' This closes NpgsqlConn2 under the blnOpenORCADB2 flag, matching
                 ' Open_ORCA_DB_Tran. The flag stays True if Close throws.
                 NpgsqlConn2.Close()
-                blnOpenORCADB = False
+                blnOpenORCADB2 = False
             End If
 
             Return rtn
@@ -512,9 +512,10 @@ Partial Module basNpgsql7
                 rtn = NpgsqlCmd2.ExecuteNonQuery()
             Else
                 NpgsqlDataRdr2 = NpgsqlCmd2.ExecuteReader()
+                rtn = 0
             End If
 
-            ' Here only positive row counts are turned into 0. Nothing maps -1 to 0.
+            ' Here positive row counts are turned into 0, and a successful read returns 0.
             If rtn > 0 Then
                 rtn = 0
             End If
@@ -552,7 +553,8 @@ Partial Module basNpgsql7
             If intRetFlag = 0 Then
                 rtn = NpgsqlCmd3.ExecuteNonQuery()
             Else
-                NpgsqlDataRdr2 = NpgsqlCmd3.ExecuteReader()
+                NpgsqlDataRdr3 = NpgsqlCmd3.ExecuteReader()
+                rtn = 0
             End If
 
             If rtn > 0 Then
@@ -639,7 +641,7 @@ Partial Module basNpgsql7
             If intRetFlag = 0 Then
                 rtn = NpgsqlCmd2.ExecuteNonQuery()
             Else
-                NpgsqlDataRdr = NpgsqlCmd2.ExecuteReader()
+                NpgsqlDataRdr2 = NpgsqlCmd2.ExecuteReader()
             End If
 
             If rtn = -1 Then
@@ -748,11 +750,10 @@ Partial Module basNpgsql7
 
         intCnt = 1
         While intCnt <= 5
-            If strHokenCombi(intCnt) <> strWCombi Then
-                ' This returns the first of slots 1 to 5 whose combination differs from strWCombi,
-                ' parsed as a number. For example, slots "0001","0002" with input "0001" give 2.
-                ' It returns 0 only if all five equal the input. A blank or non-numeric slot
-                ' throws, because nothing here catches it.
+            If strHokenCombi(intCnt) = strWCombi Then
+                ' This returns the first of slots 1 to 5 whose combination equals strWCombi,
+                ' parsed as a number. For example, slots "0001","0002" with input "0002" give 2.
+                ' It returns 0 when no slot holds the input.
                 rtn = Integer.Parse(strHokenCombi(intCnt))
                 Exit While
             End If
@@ -839,11 +840,12 @@ Partial Module basNpgsql7
             If NpgsqlDataRdr Is Nothing = False Then
                 If NpgsqlDataRdr.HasRows = True Then
                     Do Until NpgsqlDataRdr.Read = False
-                        ' Rows arrive in descending ukeid order and each row overwrites rtn, so
-                        ' the value returned is the last of the up to three rows read.
+                        ' Rows arrive in descending ukeid order, so the first row read holds the
+                        ' highest number.
                         If IsDBNull(NpgsqlDataRdr.Item("ukeid")) = False Then
                             rtn = NpgsqlDataRdr.Item("ukeid").ToString
                         End If
+                        Exit Do
                     Loop
                     NpgsqlDataRdr.Close()
                 End If

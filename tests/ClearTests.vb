@@ -92,6 +92,27 @@ Public Class ClearTests
     End Sub
 
     <Test>
+    Public Sub ClearOpensItsTransactionBesideTheFirstConnection()
+        basNpgsql7.Close_ORCA_DB_Tran()
+        basNpgsql7.Open_ORCA_DB()
+        basNpgsql7.Open_ORCA_DB_Tran()
+        Try
+            Assert.AreEqual(2, basORCA_PTByomei_Nyugaikbn_Clear.PtByomei_Nyugaikbn_Clear("2", "2026/12/15"))
+        Finally
+            basNpgsql7.Close_ORCA_DB()
+        End Try
+        Assert.AreEqual(" 1 2", Flags())
+    End Sub
+
+    <Test>
+    Public Sub ARowReadInTheTransactionLeavesTheClearFree()
+        Assert.AreEqual(0, basNpgsql7.Execute_QueryNpgSQL_TimeOut_Tran("SELECT id FROM tbl_ptbyomei", 1))
+        Assert.IsTrue(basNpgsql7.NpgsqlDataRdr2.Read())
+
+        Assert.AreEqual(2, basORCA_PTByomei_Nyugaikbn_Clear.PtByomei_Nyugaikbn_Clear("2", "2026/12/15"))
+    End Sub
+
+    <Test>
     Public Sub UnreachableServerGivesMinusOne()
         ' PostgreSQL listens on 127.0.0.1 alone, so port 5432 of 127.0.0.2 is closed.
         OpenWith("127.0.0.2")
