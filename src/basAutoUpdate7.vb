@@ -30,6 +30,7 @@ Module basAutoUpdate7
 				Auto_Update7 = 0
 			End If
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Auto_Update7 = 1
 		End Try
 	End Function
@@ -58,6 +59,7 @@ Module basAutoUpdate7
 				Auto_Update7_Local = 0
 			End If
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, "エラー発生", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 			Auto_Update7_Local = 1
 		End Try
 	End Function
@@ -77,25 +79,25 @@ Module basAutoUpdate7
 		intPosEnd = 0
 		
 		Try
-			Dim wc As System.Net.WebClient = New WebClient
-			wc.Encoding = System.Text.Encoding.GetEncoding(932)
-			strSource = wc.DownloadString(strUpdateURL)
-			wc.Dispose()
+			Using wc As System.Net.WebClient = New WebClient
+				wc.Encoding = System.Text.Encoding.GetEncoding(932)
+				strSource = wc.DownloadString(strUpdateURL)
+			End Using
 			intPosStart = strSource.IndexOf("Ver-", 0)
 			
-			If intPosStart <> 0 Then
+			If intPosStart >= 0 Then
 				intPosEnd = strSource.IndexOf(" は", intPosStart)
 				strNewVersion = strSource.Substring(intPosStart, intPosEnd - intPosStart)
 			End If
 			
-			If strNewVersion <> strVersion Then
+			If strNewVersion.Length > 0 AndAlso strNewVersion <> strVersion Then
 				Check_Update = True
 				strUpdate_Version = strNewVersion
 			Else
 				Check_Update = False
 			End If
 		Catch ex As Exception
-			Check_Update = False
+			Throw
 		End Try
 	End Function
 	
@@ -122,19 +124,19 @@ Module basAutoUpdate7
 			
 			intPosStart = strSource.IndexOf("Ver-", 0)
 			
-			If intPosStart <> 0 Then
+			If intPosStart >= 0 Then
 				intPosEnd = strSource.IndexOf(" は", intPosStart)
 				strNewVersion = strSource.Substring(intPosStart, intPosEnd - intPosStart)
 			End If
 			
-			If strNewVersion <> strVersion Then
+			If strNewVersion.Length > 0 AndAlso strNewVersion <> strVersion Then
 				Check_Update_Local = True
 				strUpdate_Version = strNewVersion
 			Else
 				Check_Update_Local = False
 			End If
 		Catch ex As Exception
-			Check_Update_Local = False
+			Throw
 		End Try
 	End Function
 	
@@ -231,7 +233,9 @@ Module basAutoUpdate7
 				System.IO.File.Delete(strExeFilePath & strExeFile & ".old2")
 			End If
 			
-			System.IO.File.Move(strExeFilePath & strExeFile, strExeFilePath & strExeFile & ".old2")
+			If basNetKyoutu7.File_Found(strExeFilePath & strExeFile) = True Then
+				System.IO.File.Move(strExeFilePath & strExeFile, strExeFilePath & strExeFile & ".old2")
+			End If
 			strDLresult = DownLoadFile_VBOnly(strDLExeFilePath, strExeFilePath & strExeFile)
 			
 			If strDLresult.Length = 0 Then
@@ -267,7 +271,9 @@ Module basAutoUpdate7
                 System.IO.File.Delete(strExeFilePath & strExeFile & ".old2")
             End If
 
-            System.IO.File.Move(strExeFilePath & strExeFile, strExeFilePath & strExeFile & ".old2")
+            If basNetKyoutu7.File_Found(strExeFilePath & strExeFile) = True Then
+                System.IO.File.Move(strExeFilePath & strExeFile, strExeFilePath & strExeFile & ".old2")
+            End If
 
             Try 'Downloadは出来なかったので、コピーにする
                 System.IO.File.Copy(strDLExeFilePath, strExeFilePath & strExeFile)

@@ -631,7 +631,7 @@ Module basNetKyoutu7
 
             Return IsDate(strWWork)
         Catch ex As Exception
-            Is_Date_Wareki = True
+            Is_Date_Wareki = False
         End Try
 
     End Function
@@ -758,6 +758,7 @@ Module basNetKyoutu7
         Try
             If System.IO.File.Exists(strWFileName) Then
                 System.IO.File.Delete(strWFileName)
+                intWWork = 1
             Else
             End If
         Catch ex As Exception
@@ -893,6 +894,7 @@ Module basNetKyoutu7
             Get_Forder = ""
 
         End If
+        fbd.Dispose()
 
     End Function
 
@@ -925,7 +927,7 @@ Module basNetKyoutu7
         Else
             Save_FileName = ""
         End If
-
+        DlgSave.Dispose()
 
     End Function
 

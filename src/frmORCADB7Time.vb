@@ -5,8 +5,8 @@ Public Class frmORCADB7Time
     End Sub
 
     ''' <summary>
-    ''' Only the digit count is checked for empty. A non-numeric digit count or timeout throws, the
-    ''' error is shown as a message, and the form still closes.
+    ''' Only the digit count is checked for empty. A non-numeric digit count or timeout throws before
+    ''' any setting changes, the error is shown as a message, and the form still closes.
     ''' </summary>
     Private Sub cmdSave_Click(sender As System.Object, e As System.EventArgs) Handles cmdSave.Click
         Try
@@ -16,14 +16,15 @@ Public Class frmORCADB7Time
                 Exit Sub
             End If
 
+            Dim intKeta As Integer = Integer.Parse(txtKeta.Text)
+            Dim intTimeOut As Integer = Integer.Parse(txtTimeOut.Text)
+
             basORCA7.strORCAIPAddress = txtIPAdd.Text
-            basORCA7.intORCAKanjyaKeta = Integer.Parse(txtKeta.Text)
+            basORCA7.intORCAKanjyaKeta = intKeta
             basORCA7.strORCA_DBID = txtUser.Text
             basORCA7.strORCA_DBPass = txtPass.Text
-            basORCA7.intORCA_DBTimeOut = Integer.Parse(txtTimeOut.Text)
+            basORCA7.intORCA_DBTimeOut = intTimeOut
 
-            ' If a parse above throws, the fields already assigned keep their new values but
-            ' Put_Sys_ORCA2 is not called.
             Dim intRet As Integer = basORCA7.Put_Sys_ORCA2()
 
         Catch ex As Exception

@@ -33,6 +33,18 @@ Public Class UpdateTests
     End Sub
 
     <Test>
+    Public Sub VersionAtTheStartOfThePageIsRead()
+        basAutoUpdate7.strUpdateLocal = strDir
+        Dim strHtml As String = Path.Combine(strDir, basNetKyoutu7.Get_AppExeName2() & ".html")
+        File.WriteAllText(strHtml, "Ver-" & GetType(frmMain).Assembly.GetName().Version.ToString & " は公開中です。", System.Text.Encoding.GetEncoding("Shift_JIS"))
+        Assert.IsFalse(basAutoUpdate7.Check_Update_Local())
+
+        File.WriteAllText(strHtml, "Ver-99.0.0.0 は公開中です。", System.Text.Encoding.GetEncoding("Shift_JIS"))
+        Assert.IsTrue(basAutoUpdate7.Check_Update_Local())
+        Assert.AreEqual("Ver-99.0.0.0", basAutoUpdate7.strUpdate_Version)
+    End Sub
+
+    <Test>
     Public Sub LocalUpdateDatTurnsOffTheWebMode()
         File.WriteAllText(Path.Combine(basNetKyoutu7.Get_AppPath2(), "local_update.dat"), strDir & vbCrLf)
         Assert.IsFalse(basAutoUpdate7.Update_Mode_Web())
