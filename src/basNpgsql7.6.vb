@@ -339,10 +339,9 @@ Partial Module basNpgsql7
                     End If
 
                     If IsDBNull(NpgsqlDataRdr("kanritbl")) = False Then
-                        ' Substring(0, 20) throws when kanritbl is shorter than 20 characters. The
-                        ' catch then makes the function return 0, while rows already copied stay
-                        ' in the arrays.
-                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString().Substring(0, 20).Trim
+                        ' The name is the first 20 characters of kanritbl, trimmed; shorter text is
+                        ' padded first.
+                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString().PadRight(20).Substring(0, 20).Trim
                     End If
                 End While
                 NpgsqlDataRdr.Close()
@@ -383,7 +382,7 @@ Partial Module basNpgsql7
                     ' the returned total.
                     If NpgsqlDataRdr("kbncd").ToString().Trim.Length > 0 Then
                         strORCAKaCode(i) = NpgsqlDataRdr("kbncd").ToString().Trim
-                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString().Substring(0, 20).Trim
+                        strORCAKaName(i) = NpgsqlDataRdr("kanritbl").ToString().PadRight(20).Substring(0, 20).Trim
                     End If
 
                 End While

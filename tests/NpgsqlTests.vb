@@ -101,12 +101,14 @@ Public Class NpgsqlTests
 
     <Test>
     Public Sub ShortCodeListNamesAreKept()
-        Run("INSERT INTO tbl_syskanri VALUES ('1012', '01', '99999999', '午前'), ('1028', '01', '99999999', '初診')")
+        Run("INSERT INTO tbl_syskanri VALUES ('1012', '01', '99999999', '午前'), ('1028', '01', '99999999', '初診'), ('1005', '01', '99999999', '内科')")
 
         Assert.AreEqual(1, basNpgsql7.ORCA_Get_Yoyaku_Detail())
         Assert.AreEqual("午前", basNpgsql7.strORCAYoyakuDetailName(1))
         Assert.AreEqual(1, basNpgsql7.ORCA_Get_Yoyaku_Naiyo())
         Assert.AreEqual("初診", basNpgsql7.strORCAYoyakuNaiyo(1))
+        Assert.AreEqual(1, basNpgsql7.ORCA_Get_Ka_Data())
+        Assert.AreEqual("内科", basNpgsql7.strORCAKaName(1))
     End Sub
 
     <Test>
