@@ -267,7 +267,6 @@ Module basNetKyoutu7
 
         Dim wareki2() As String = {"明治", "大正", "昭和", "平成", "令和"}
         Dim warekiChar() As String = {"M", "T", "S", "H", "R"}
-        Dim i As Integer
 
         '西暦を和暦へ : cjc.GetEra(dt)
         '和暦の年数を取得する : cjc.GetYear(dt)
@@ -511,8 +510,6 @@ Module basNetKyoutu7
         Convert_UTF2SJIS = ""
 
         '.NET Frameworkの文字コードを示すEncodingオブジェクトを作成する
-        'UTF-8
-        Dim sjisEnc As System.Text.Encoding = System.Text.Encoding.UTF8
         'Shift JIS
         Dim eucEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
 
@@ -557,7 +554,6 @@ Module basNetKyoutu7
         Dim warekiChar() As String = {"M", "T", "S", "H", "R"}
         Dim date1 As Date
         Dim strWWork As String = ""
-        Dim strWWork2 As String = ""
         Dim strWWork3 As String = ""
 
         CovertData_YYYYMMDD_Wareki = ""
@@ -598,16 +594,9 @@ Module basNetKyoutu7
 
     Public Function Is_Date_Wareki(ByVal strWDate As String, ByVal intWFlag As Integer) As Boolean
 
-        '年号情報
-        Dim cjc As New System.Globalization.JapaneseCalendar
-        '和暦定数
-        Dim wareki2() As String = {"明治", "大正", "昭和", "平成", "令和"}
-        Dim warekiChar() As String = {"M", "T", "S", "H", "R"}
         Dim strWWork As String = ""
-        Dim strWWork2 As String = ""
         Dim strWWork3 As String = ""
         Dim strWWork4 As String = ""
-        Dim i As Integer
 
         Is_Date_Wareki = False
 
@@ -1009,7 +998,6 @@ Module basNetKyoutu7
     End Function
 
     Public Function Get_XML_Key_Value(ByVal strWXML As String, ByVal strWKey As String) As String
-        Dim strWWork As String = ""
         Dim intPoint1 As Integer = 0
         Dim intPoint2 As Integer = 0
 

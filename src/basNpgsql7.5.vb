@@ -19,7 +19,6 @@ Partial Module basNpgsql7
         Dim strSql1 As String
         Dim strSql2 As String
         Dim strSql3 As String
-        Dim strSql4 As String = ""
         Dim intRtn As Integer
 
         Try
@@ -141,7 +140,6 @@ Partial Module basNpgsql7
         Dim strSql1 As String
         Dim strSql2 As String
         Dim strSql3 As String
-        Dim strSql4 As String = ""
         Dim intRtn As Integer
 
         Try

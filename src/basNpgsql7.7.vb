@@ -395,7 +395,6 @@ Partial Module basNpgsql7
     ''' </summary>
     Function ORCA_Get_Tel(ByVal strwCode As String) As Integer
         Dim strSQL As New String("")
-        Dim strWCodeWork As String = ""
 
         ORCA_Get_Tel = 0
 

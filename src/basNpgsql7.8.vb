@@ -76,7 +76,7 @@ Partial Module basNpgsql7
         Try
             Dim intCount As Integer
             Dim strSQL As String
-            Dim strWymd, strWhms, strWTime As String
+            Dim strWymd As String
             Dim intWLoop, intWLoop2 As Integer
             Dim strWday1, strWZenKaiDay As String
             strWZenKaiDay = ""
@@ -219,7 +219,6 @@ Partial Module basNpgsql7
         Dim intRet As Integer
         Dim dtNow As DateTime = DateTime.Now
         Dim strymd, strhms As String
-        Dim strDrCode As String
         Dim strUketukeNum As String = ""
 
         Try

@@ -364,7 +364,6 @@ Partial Module basNpgsql7
 
     Public Function Close_ORCA_DB() As Integer
         Dim rtn As Integer = 0
-        Dim wintcnt As Integer = 0
 
         Try
             If blnOpenORCADB = True Then
@@ -383,7 +382,6 @@ Partial Module basNpgsql7
 
     Public Function Close_ORCA_DB2() As Integer
         Dim rtn As Integer = 0
-        Dim wintcnt As Integer = 0
 
         Try
             If blnOpenORCADB2 = True Then
@@ -400,7 +398,6 @@ Partial Module basNpgsql7
 
     Public Function Close_ORCA_DB3() As Integer
         Dim rtn As Integer = 0
-        Dim wintcnt As Integer = 0
 
         Try
             If blnOpenORCADB3 = True Then
@@ -417,7 +414,6 @@ Partial Module basNpgsql7
 
     Public Function Close_ORCA_DB_Tran() As Integer
         Dim rtn As Integer = 0
-        Dim wintcnt As Integer = 0
 
         Try
             If blnOpenORCADB2 = True Then
@@ -685,7 +681,7 @@ Partial Module basNpgsql7
         Return rtn
     End Function
     Public Function Add_Ka_Data2CombBox(objComb As GarrolioComboBox7.GarrolioComboBox7) As Integer
-        Dim intCnt As Integer = 0, rtn As Integer = 0
+        Dim intCnt As Integer = 0
         Try
             objComb.Items.Clear()
             ' Items are written as "code-name" for slots 1 to intORCAKaCount. A count above the
@@ -700,7 +696,7 @@ Partial Module basNpgsql7
     End Function
 
     Public Function Add_Byoto_Data2CombBox(objComb As GarrolioComboBox7.GarrolioComboBox7) As Integer
-        Dim intCnt As Integer = 0, rtn As Integer = 0
+        Dim intCnt As Integer = 0
         Try
             objComb.Items.Clear()
             For intCnt = 1 To basNpgsql7.intORCAByotoCount
@@ -713,7 +709,7 @@ Partial Module basNpgsql7
     End Function
 
     Public Function Add_Generic_Data2CombBox(objComb As GarrolioComboBox7.GarrolioComboBox7) As Integer
-        Dim intCnt As Integer = 0, rtn As Integer = 0, intRtn As Integer = 0
+        Dim intRtn As Integer = 0
         Dim strwSQL As String
         Dim wGeneric As String
         Try

@@ -498,7 +498,6 @@ Module basORCA7
     ''' </summary>
     Public Function Convert_Time_Kaikei(strWTime As String) As String
         Dim strWork As String = ""
-        Dim strWork2 As String = ""
 
         Convert_Time_Kaikei = ""
         If strWTime = "0" Then Exit Function
@@ -519,7 +518,6 @@ Module basORCA7
     ''' </summary>
     Public Function Convert_Time_Uketuke(strWTime As String) As String
         Dim strWork As String = ""
-        Dim strWork2 As String = ""
 
         Convert_Time_Uketuke = ""
         If strWTime.Trim.Length <= 0 Then Exit Function

@@ -22,8 +22,6 @@ Module basORCA_PTByomei_Nyugaikbn_Clear
         Dim strPass As String            'INIファイルのパス
         Dim strIniPath As String '実際にあるIniファイルのパス
         Dim sData As New System.Text.StringBuilder
-        Dim strDummy As String = ""
-        Dim strDummy2 As String = ""
         sData.Capacity = 256
         strIniPath = basNetKyoutu7.Get_AppPath2()
         If Not strIniPath.EndsWith("\") Then
@@ -109,8 +107,6 @@ Module basORCA_PTByomei_Nyugaikbn_Clear
         Dim strPass As String            'INIファイルのパス
         Dim strIniPath As String '実際にあるIniファイルのパス
         Dim strWork As String
-        Dim strDummy As String = ""
-        Dim strDummy2 As String = ""
         strIniPath = basNetKyoutu7.Get_AppPath2()
         If Not strIniPath.EndsWith("\") Then
             strIniPath = strIniPath & "\"

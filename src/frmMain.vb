@@ -204,17 +204,11 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuToolOption_Click(sender As System.Object, e As System.EventArgs) Handles mnuToolOption.Click
-        Dim intRedCnt As Integer = 0
-
         MessageBox.Show("現バージョンでは、設定項目は、ありません。", "情報", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
-        Dim frmOpt As frmOption
 
     End Sub
 
     Private Sub mnuToolORCA_Click(sender As System.Object, e As System.EventArgs) Handles mnuToolORCA.Click
-        Dim intRedCnt As Integer = 0
-
         Dim frmTime As New frmORCADB7Time
 
         With frmTime
