@@ -8,19 +8,6 @@ Partial Module basNpgsql7
     '入金用データ
 
     ''' <summary>
-    ''' SQL文字列リテラル用に値をエスケープする
-    ''' </summary>
-    ''' <param name="strValue">値</param>
-    ''' <returns></returns>
-    ''' <remarks></remarks>
-    Private Function EscapeSqlValue(ByVal strValue As String) As String
-        ' Nothing becomes an empty string, and only single quotes are doubled, so the result is
-        ' only usable inside a quoted literal.
-        If strValue Is Nothing Then Return ""
-        Return strValue.Replace("'", "''")
-    End Function
-
-    ''' <summary>
     ''' 初診日の取得を行う（その患者のすべての科で探す）
     ''' </summary>
     ''' <param name="strWPTID">ＩＤ</param>
@@ -39,10 +26,10 @@ Partial Module basNpgsql7
             strSQL = "SELECT tbl_jyurrk.*,to_date(sryymd,'yyyyMMdd') as SyohoDay FROM tbl_jyurrk"
             ' Strictly earlier than strWDay, so a visit on that same day is not returned; strWDay
             ' is compared as given and must use the same format as sryymd.
-            strSQL1 = " WHERE ptid='" & EscapeSqlValue(strWPTID) & "' AND nyugaikbn='2' AND sryymd<'" & EscapeSqlValue(strWDay) & "'"
+            strSQL1 = " WHERE ptid='" & QuoteSqlValue(strWPTID) & "' AND nyugaikbn='2' AND sryymd<'" & QuoteSqlValue(strWDay) & "'"
             strSQL1 = strSQL1 & " AND (srykbn2='01' or srykbn3='01' or srykbn4='01')"
             ' An empty department searches every department of the patient.
-            If strWka.Length > 0 Then strSQL1 = strSQL1 & " AND sryka='" & EscapeSqlValue(strWka) & "'"
+            If strWka.Length > 0 Then strSQL1 = strSQL1 & " AND sryka='" & QuoteSqlValue(strWka) & "'"
             ' Up to three rows are fetched, but only the first, most recent one is read.
             strSQL1 = strSQL1 & " ORDER BY sryymd DESC LIMIT 3 OFFSET 0"
 
@@ -89,7 +76,7 @@ Partial Module basNpgsql7
             ' Only the presence of a skip code matters; its value is never used.
             If strWWSkipCode.Length <> 0 Then
                 '除外区分が「外来汎用コンピュータ項目」が外来汎用入力に「初診日」と入力
-                strSQL = "SELECT zainum from tbl_sryact where ptid='" & EscapeSqlValue(strWPTID) & "' AND nyugaikbn='2' AND sryka='" & EscapeSqlValue(strWka) & "' AND sryym<='" & EscapeSqlValue(strWymd) & "' AND (srycd1='008500036' or srycd2='008500036' or srycd3='008500036' or srycd4='008500036' or srycd5='008500036') "
+                strSQL = "SELECT zainum from tbl_sryact where ptid='" & QuoteSqlValue(strWPTID) & "' AND nyugaikbn='2' AND sryka='" & QuoteSqlValue(strWka) & "' AND sryym<='" & QuoteSqlValue(strWymd) & "' AND (srycd1='008500036' or srycd2='008500036' or srycd3='008500036' or srycd4='008500036' or srycd5='008500036') "
                 intCount = Execute_QueryNpgSQL(strSQL, 1)
                 If NpgsqlDataRdr IsNot Nothing AndAlso NpgsqlDataRdr.HasRows = True Then
 
@@ -117,7 +104,7 @@ Partial Module basNpgsql7
                   "(tbl_sryacct_main.sryka = tbl_sryact.sryka) AND " & _
                   "(tbl_sryacct_main.sryym = tbl_sryact.sryym) AND (tbl_sryacct_main.srykbn = tbl_sryact.srykbn) " & _
                   "WHERE (tbl_sryact.srysyukbn<>'290' AND (tbl_sryact.srysyukbn>'147' AND tbl_sryact.srysyukbn<'235') ) " & _
-                  " AND (tbl_sryacct_main.srykbn='21' or tbl_sryacct_main.srykbn='22' or tbl_sryacct_main.srykbn='23' or tbl_sryacct_main.srykbn='14') AND tbl_sryacct_main.ptid='" & EscapeSqlValue(strWPTID) & "' AND tbl_sryacct_main.nyugaikbn='2' AND tbl_sryacct_main.sryka='" & EscapeSqlValue(strWka) & "' AND tbl_sryacct_main.sryym<='" & EscapeSqlValue(strWymd) & "'" & stringZainum & " GROUP BY tbl_sryacct_main.sryym ORDER BY tbl_sryacct_main.sryym DESC"
+                  " AND (tbl_sryacct_main.srykbn='21' or tbl_sryacct_main.srykbn='22' or tbl_sryacct_main.srykbn='23' or tbl_sryacct_main.srykbn='14') AND tbl_sryacct_main.ptid='" & QuoteSqlValue(strWPTID) & "' AND tbl_sryacct_main.nyugaikbn='2' AND tbl_sryacct_main.sryka='" & QuoteSqlValue(strWka) & "' AND tbl_sryacct_main.sryym<='" & QuoteSqlValue(strWymd) & "'" & stringZainum & " GROUP BY tbl_sryacct_main.sryym ORDER BY tbl_sryacct_main.sryym DESC"
 
             intCount = Execute_QueryNpgSQL(strSQL, 1)
             If NpgsqlDataRdr IsNot Nothing AndAlso NpgsqlDataRdr.HasRows = True Then
@@ -177,9 +164,9 @@ Partial Module basNpgsql7
             strSQL = "SELECT tbl_jyurrk.ptid,to_date(sryymd,'yyyyMMdd') as SyohoDay FROM tbl_jyurrk INNER JOIN tbl_ptnum ON tbl_jyurrk.ptid=tbl_ptnum.ptid"
             ' Unlike the other lookup, the given day itself is included, and slashes are removed
             ' first.
-            strSQL1 = " WHERE ptnum='" & EscapeSqlValue(strWPTNum) & "' AND nyugaikbn='2' AND sryymd<='" & EscapeSqlValue(strWPTDay) & "'"
+            strSQL1 = " WHERE ptnum='" & QuoteSqlValue(strWPTNum) & "' AND nyugaikbn='2' AND sryymd<='" & QuoteSqlValue(strWPTDay) & "'"
             strSQL1 = strSQL1 & " AND (srykbn2='01' or srykbn3='01' or srykbn4='01')"
-            If strWka.Length > 0 Then strSQL1 = strSQL1 & " AND sryka='" & EscapeSqlValue(strWka) & "'"
+            If strWka.Length > 0 Then strSQL1 = strSQL1 & " AND sryka='" & QuoteSqlValue(strWka) & "'"
             strSQL1 = strSQL1 & " ORDER BY sryymd DESC LIMIT 3 OFFSET 0"
 
             ' Cleared first so it stays empty when no row matches.
@@ -249,12 +236,12 @@ Partial Module basNpgsql7
             strSQL = "INSERT INTO tbl_uketuke(ukeymd,ukeid,uketime,ptid,name,sryka,srynaiyo,opid,creymd,upymd,uphms,hospnum"
             ' The reception number goes in unquoted as a number; it always comes from
             ' Integer.Parse or the literal 1.
-            strSQL1 = " Values ('" & strymd & "'," & strWUNum & ",'" & strhms & "','" & EscapeSqlValue(strWPTID) & "','" & EscapeSqlValue(strWPTName) & "','" & EscapeSqlValue(strWKa) & "','" & EscapeSqlValue(strWNaiyo) & "','ormaster','" & strymd & "','" & strymd & "','" & strhms & "',1"
+            strSQL1 = " Values ('" & strymd & "'," & strWUNum & ",'" & strhms & "','" & QuoteSqlValue(strWPTID) & "','" & QuoteSqlValue(strWPTName) & "','" & QuoteSqlValue(strWKa) & "','" & QuoteSqlValue(strWNaiyo) & "','ormaster','" & strymd & "','" & strymd & "','" & strhms & "',1"
             ' The drcd column is only listed when a doctor code is given, so an empty code leaves
             ' the column to its default.
             If strWDrCode.Length > 0 Then
                 strSQL = strSQL & ",drcd)"
-                strSQL1 = strSQL1 & " ,'" & EscapeSqlValue(strWDrCode) & "')"
+                strSQL1 = strSQL1 & " ,'" & QuoteSqlValue(strWDrCode) & "')"
             Else
                 strSQL = strSQL & ")"
                 strSQL1 = strSQL1 & ")"
@@ -350,7 +337,7 @@ Partial Module basNpgsql7
 
         ' Every reservation of this patient on this day in this department is updated, not just
         ' one.
-        strSQL = "UPDATE tbl_yyk SET kakren='6'  where ptid='" & EscapeSqlValue(strwID) & "' AND yykymd='" & EscapeSqlValue(strWDay) & "' AND sryka='" & EscapeSqlValue(strWKa) & "'"
+        strSQL = "UPDATE tbl_yyk SET kakren='6'  where ptid='" & QuoteSqlValue(strwID) & "' AND yykymd='" & QuoteSqlValue(strWDay) & "' AND sryka='" & QuoteSqlValue(strWKa) & "'"
         intRet = Execute_QueryNpgSQL(strSQL, 0)
 
         Return intRet
