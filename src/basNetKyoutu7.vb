@@ -511,13 +511,13 @@ Module basNetKyoutu7
 
         '.NET Frameworkの文字コードを示すEncodingオブジェクトを作成する
         'Shift JIS
-        Dim eucEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
+        Dim sjisEnc As System.Text.Encoding = System.Text.Encoding.GetEncoding(932)
 
         '文字列をShift JISのbyte配列に変換
-        Dim eucBytes As Byte() = eucEnc.GetBytes(strWData)
+        Dim sjisBytes As Byte() = sjisEnc.GetBytes(strWData)
 
         'Shift JISのbyte配列を文字列に変換
-        Convert_UTF2SJIS = eucEnc.GetString(eucBytes)
+        Convert_UTF2SJIS = sjisEnc.GetString(sjisBytes)
 
 
     End Function
@@ -1133,8 +1133,7 @@ Module basNetKyoutu7
         End If
     End Function
 
-    Function Is_Numeric(ByVal stWTarget As String) As Boolean
-        Dim strWTarget As String = stWTarget
+    Function Is_Numeric(ByVal strWTarget As String) As Boolean
 
         ' NumberStyles.Any with the current culture accepts thousands separators, a currency
         ' symbol, exponents, and parentheses as a minus sign, so "(1,000)" returns True.

@@ -13,9 +13,9 @@ Module basORCA7
     Public strORCA_DBPass As String
 
     '設定ファイル
+    '患者コードの最大桁数
     Public intORCAKanjyaKeta As Integer = 6
 
-    '患者コードの最大桁数
     Public intORCA_DBTimeOut As Integer = 60 * 10 'ORCA-DBタイムアウト秒(10分）
     Public strNowORCAkanjyaCode As String
 
@@ -685,8 +685,8 @@ Module basORCA7
     Function Get_Sys_ORCA() As Integer
         Dim strPath As String
 
-        Dim sKey As String
-        Dim sValue As String
+        Dim strSection As String
+        Dim strKey As String
         Dim result As Integer = 0
         Dim szTmp As New System.Text.StringBuilder
         szTmp.Capacity = 256
@@ -703,10 +703,10 @@ Module basORCA7
         ' settings file.
         strPath = strPath & Get_AppExeName2() & ".ini"
 
-        sKey = "ORCA"
-        sValue = "ORCA_Keta"
+        strSection = "ORCA"
+        strKey = "ORCA_Keta"
         ' A missing key falls back to "6", matching the initializer of intORCAKanjyaKeta.
-        result = GetPrivateProfileString(sKey, sValue, "6", szTmp, szTmp.Capacity, strPath)
+        result = GetPrivateProfileString(strSection, strKey, "6", szTmp, szTmp.Capacity, strPath)
         intORCAKanjyaKeta = Integer.Parse(szTmp.ToString)
 
         Get_Sys_ORCA = 0
@@ -719,8 +719,8 @@ Module basORCA7
     Function Get_Sys_ORCA2() As Integer
         Dim strPath As String
 
-        Dim sKey As String
-        Dim sValue As String
+        Dim strSection As String
+        Dim strKey As String
         Dim result As Integer = 0
         Dim szTmp As New System.Text.StringBuilder
         ' Values longer than 255 characters come back cut short, since the buffer also holds the
@@ -737,33 +737,33 @@ Module basORCA7
 
         strPath = strPath & Get_AppExeName2() & ".ini"
 
-        sKey = "ORCA"
-        sValue = "ORCA_Keta"
-        result = GetPrivateProfileString(sKey, sValue, "6", szTmp, szTmp.Capacity, strPath)
+        strSection = "ORCA"
+        strKey = "ORCA_Keta"
+        result = GetPrivateProfileString(strSection, strKey, "6", szTmp, szTmp.Capacity, strPath)
         ' Integer.Parse throws on a blank or non-numeric ORCA_Keta, so the rest of the settings
         ' are then not loaded.
         intORCAKanjyaKeta = Integer.Parse(szTmp.ToString)
 
-        sKey = "ORCA"
-        sValue = "IPAdd"
-        result = GetPrivateProfileString(sKey, sValue, "", szTmp, szTmp.Capacity, strPath)
+        strSection = "ORCA"
+        strKey = "IPAdd"
+        result = GetPrivateProfileString(strSection, strKey, "", szTmp, szTmp.Capacity, strPath)
         strORCAIPAddress = szTmp.ToString
 
-        sKey = "ORCA"
-        sValue = "DBID"
-        result = GetPrivateProfileString(sKey, sValue, "", szTmp, szTmp.Capacity, strPath)
+        strSection = "ORCA"
+        strKey = "DBID"
+        result = GetPrivateProfileString(strSection, strKey, "", szTmp, szTmp.Capacity, strPath)
         strORCA_DBID = szTmp.ToString
 
-        sKey = "ORCA"
-        sValue = "DBPass"
-        result = GetPrivateProfileString(sKey, sValue, "", szTmp, szTmp.Capacity, strPath)
+        strSection = "ORCA"
+        strKey = "DBPass"
+        result = GetPrivateProfileString(strSection, strKey, "", szTmp, szTmp.Capacity, strPath)
         strORCA_DBPass = szTmp.ToString
 
-        sKey = "ORCA"
-        sValue = "DBTimeOut"
+        strSection = "ORCA"
+        strKey = "DBTimeOut"
         ' The file default is 30, so a missing DBTimeOut key replaces the 600-second initializer
         ' with 30 seconds.
-        result = GetPrivateProfileString(sKey, sValue, "30", szTmp, szTmp.Capacity, strPath)
+        result = GetPrivateProfileString(strSection, strKey, "30", szTmp, szTmp.Capacity, strPath)
         intORCA_DBTimeOut = Integer.Parse(szTmp.ToString)
 
         Get_Sys_ORCA2 = 0

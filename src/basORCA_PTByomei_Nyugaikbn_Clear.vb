@@ -19,7 +19,7 @@ Module basORCA_PTByomei_Nyugaikbn_Clear
         Dim intRet As Integer = 0
 
         '-----Iniファイルの内容を取得
-        Dim strPass As String            'INIファイルのパス
+        Dim strIniFile As String            'INIファイルのパス
         Dim strIniPath As String '実際にあるIniファイルのパス
         Dim sData As New System.Text.StringBuilder
         sData.Capacity = 256
@@ -27,12 +27,12 @@ Module basORCA_PTByomei_Nyugaikbn_Clear
         If Not strIniPath.EndsWith("\") Then
             strIniPath = strIniPath & "\"
         End If
-        strPass = strIniPath & basNetKyoutu7.Get_AppExeName2() & ".ini" 'EXEの名前取得
+        strIniFile = strIniPath & basNetKyoutu7.Get_AppExeName2() & ".ini" 'EXEの名前取得
 
         '-----------------------------
         'Iniファイルの内容を取得
         '-----------------------------
-        intRet = CInt(basNetKyoutu7.GetPrivateProfileString("Option", "Transaction", "0", sData, CUInt(sData.Capacity), strPass))
+        intRet = CInt(basNetKyoutu7.GetPrivateProfileString("Option", "Transaction", "0", sData, CUInt(sData.Capacity), strIniFile))
 
         ' A non-numeric value makes Integer.Parse throw to the caller.
         intTransaction = Integer.Parse(sData.ToString)
@@ -104,14 +104,14 @@ Module basORCA_PTByomei_Nyugaikbn_Clear
 
 
         '-----Iniファイルの内容を更新
-        Dim strPass As String            'INIファイルのパス
+        Dim strIniFile As String            'INIファイルのパス
         Dim strIniPath As String '実際にあるIniファイルのパス
         Dim strWork As String
         strIniPath = basNetKyoutu7.Get_AppPath2()
         If Not strIniPath.EndsWith("\") Then
             strIniPath = strIniPath & "\"
         End If
-        strPass = strIniPath & basNetKyoutu7.Get_AppExeName2() & ".ini" 'EXEの名前取得
+        strIniFile = strIniPath & basNetKyoutu7.Get_AppExeName2() & ".ini" 'EXEの名前取得
 
         '-----------------------------
         'Iniファイルの内容更新
@@ -121,7 +121,7 @@ Module basORCA_PTByomei_Nyugaikbn_Clear
         strWork = intTransaction.ToString
         '2015.9.4 WritePrivateProfileSectionがWindows10で不具合がある為
         '            WritePrivateProfileStringで対応
-        intRet = basNetKyoutu7.WritePrivateProfileString("Option", "Transaction", strWork, strPass)
+        intRet = basNetKyoutu7.WritePrivateProfileString("Option", "Transaction", strWork, strIniFile)
         Return intRet
 
     End Function
